@@ -6,6 +6,10 @@ Public Class Form1
 
     Private WithEvents oFormSensor As Form_Sensor = Nothing
 
+    Private oWeatherDataManager As WeatherDataManager = Nothing
+    Private oWeatherDataWriter As WeatherDataWriter = Nothing
+    Private oWeatherDataWriter_Sensor As WeatherDataWriter_Sensor = Nothing
+
     Public Sub New()
 
         'This call is required by the Windows Form Designer.
@@ -31,7 +35,7 @@ Public Class Form1
 
 #Region " Control des évènements "
 
-    Private Sub Button_StartStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button_StartStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_StartStop.Click
 
         ' The running state is held only in the menu text, so these strings must match the
         ' designer text exactly. The designer starts the timer enabled with "Arrêter" shown.
@@ -121,6 +125,9 @@ Public Class Form1
 
         Return 0
     End Function
+    Private Sub ToolStripMenuItem_About_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_About.Click
+        MsgBox(My.Application.Info.ProductName & " " & My.Application.Info.Version.ToString, MsgBoxStyle.Information, "A propos de...")
+    End Sub
     Private Sub ToolStripMenuItem_Quit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem_Quit.Click
         Me.Close()
     End Sub

@@ -703,9 +703,10 @@ Public Class FormMain
                 If HideDeviceErrMessage Then
                     Dim lastindex As Integer
                     ' Searching from Length - 2 skips the text's own trailing CrLf, so the match
-                    ' is the break before the last line. Remove(lastindex + 2) keeps that break.
+                    ' is the break before the last line. Remove(lastindex + 2) keeps that break;
+                    ' with a single line there is none (-1) and the whole text is replaced.
                     lastindex = oTextbox.Text.LastIndexOf(ControlChars.CrLf, oTextbox.Text.Length - 2)
-                    oTextbox.Text = oTextbox.Text.Remove(lastindex + 2)
+                    oTextbox.Text = If(lastindex < 0, "", oTextbox.Text.Remove(lastindex + 2))
                 End If
 
                 oTextbox.Text = oTextbox.Text + formText
@@ -1089,6 +1090,9 @@ Public Class FormMain
     End Sub
 
     Private Sub FormMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        oForm1 = New Form1
+        oForm1.Show()
+        FormMain_Move(sender, e)
         Start(False)
     End Sub
 
