@@ -55,19 +55,15 @@ Public Class UserControl_Sensor
         ' Créneaux de la dernière heure, le plus ancien à gauche, le dernier finissant maintenant
         Dim iSlots As Integer = CInt(Math.Ceiling(3600 / dbUpdateInterval))
         Dim bFilled(iSlots - 1) As Boolean
-        Dim iReceived As Integer = 0
         Dim oNow As Date = Now
         Dim i As Integer
 
         For Each o As ValeurHeure In oValeurHeureArray
             i = iSlots - 1 - CInt(Int((oNow - o.Heure).TotalSeconds / dbUpdateInterval))
-            If i >= 0 AndAlso i < iSlots AndAlso Not bFilled(i) Then
-                bFilled(i) = True
-                iReceived += 1
-            End If
+            If i >= 0 AndAlso i < iSlots Then bFilled(i) = True
         Next
 
-        e.Graphics.DrawString("Dernière heure : " & iReceived & " créneaux reçus sur " & iSlots & " de " & Format(dbUpdateInterval, "0.#") & " s", Me.Font, Brushes.Black, 4, 4)
+        e.Graphics.DrawString("Dernière heure : " & bFilled.Count(Function(b) b) & " créneaux reçus sur " & iSlots & " de " & Format(dbUpdateInterval, "0.#") & " s", Me.Font, Brushes.Black, 4, 4)
 
         ' Empty slots first, then the filled ones over them, so that a filled slot narrower than a
         ' pixel still shows.
