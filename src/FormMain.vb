@@ -303,14 +303,17 @@ Public Class FormMain
         Try
             If (HIDHandle <> 0) Then
                 FileIOApiDeclarations.CloseHandle(HIDHandle)
+                HIDHandle = 0
             End If
 
             If (ReadHandle <> 0) Then
                 FileIOApiDeclarations.CloseHandle(ReadHandle)
+                ReadHandle = 0
             End If
 
             If (WriteHandle <> 0) Then
                 FileIOApiDeclarations.CloseHandle(WriteHandle)
+                WriteHandle = 0
             End If
 
             MyDeviceManagement.StopReceivingDeviceNotifications(DeviceNotificationHandle)
@@ -364,7 +367,11 @@ Public Class FormMain
             End If
 
         Catch ex As Exception
-
+            ' A report whose handling fails ends this read chain. As on loss, the handles are
+            ' closed and the timer starts reading again.
+            bReading = False
+            Shutdown()
+            MyDeviceDetected = False
         End Try
 
     End Sub
@@ -561,7 +568,9 @@ Public Class FormMain
 
             ' Byte 1 of each input report holds the number of payload bytes, which start at index
             ' 2. A report with byte 1 = 3 appends bytes 2 to 4 and adds 3 to
-            ' GlobalInputReportBufferLength.
+            ' GlobalInputReportBufferLength. Bytes that no frame has claimed are dropped once the
+            ' report no longer fits the buffer.
+            If GlobalInputReportBufferLength + InputReportBuffer(1) >= GlobalInputReportBuffer.Length Then GlobalInputReportBufferLength = 0
             For i = 2 To 1 + InputReportBuffer(1)
                 GlobalInputReportBuffer(GlobalInputReportBufferLength + i - 2) = InputReportBuffer(i)
             Next

@@ -74,6 +74,11 @@ Public Class WeatherDataUpdater
                 iCount += 1
             End While
 
+            ' A text shorter than the saved one has been cleared or replaced, so it is read again
+            ' from its start.
+            If Len(sWD1) < Len(sOldWDText1) Then sOldWDText1 = ""
+            If Len(sWD2) < Len(sOldWDText2) Then sOldWDText2 = ""
+
             'check for changes
             If Len(sOldWDText1) < Len(sWD1) Or Len(sOldWDText2) < Len(sWD2) Then
                 'get changed text
@@ -92,8 +97,8 @@ Public Class WeatherDataUpdater
             End If
 
         Catch ex As ArgumentOutOfRangeException
-            ' This can occur if the window text has changed
-            ' since the last time it was retrieved.
+            ' A window text that became shorter no longer reaches here: it is read again from its
+            ' start.
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

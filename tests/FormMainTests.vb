@@ -64,12 +64,15 @@ Public Class FormMainTests
             End Sub))
     End Sub
 
+    ''' <summary>
+    ''' Enough frames with a wrong checksum to fill the 1001-byte frame buffer come before a good one.
+    ''' </summary>
     <Fact>
-    Public Sub FrameWithAWrongChecksum_IsNotDecoded()
+    Public Sub FramesWithAWrongChecksum_AreNotDecoded_AndReadingGoesOn()
         Dim sBadBarometer As String = Frame(&H0, &H46, &HF1, &H23, &HF5, &H33).Replace("82 02", "83 02")
-        WithStation(sBadBarometer & SENSOR0, Sub() RunFormMain(
+        WithStation(String.Concat(Enumerable.Repeat(sBadBarometer, 101)) & SENSOR0, Sub() RunFormMain(
             Sub(oFormMain, oForm1)
-                Assert.True(Pump(Function() oFormMain.TextBox1.Text.Contains("Device has been lost"), 15))
+                Assert.True(Pump(Function() oFormMain.TextBox1.Text.Contains("Device has been lost"), 40))
                 Assert.Contains("Sensor 0 : ", oFormMain.TextBox2.Text)
                 Assert.DoesNotContain("Baro", oFormMain.TextBox2.Text)
                 Assert.True(Double.IsNaN(oForm1.WeatherDataManager.GetMeanValue(7, 60)))

@@ -3,7 +3,7 @@ Imports System.IO
 Public Class WeatherDataUpdaterTests
 
     <Fact>
-    Public Sub Update_ReadsTheTextAppendedToTheStationWindow()
+    Public Sub Update_ReadsTheNewTextOfTheStationWindow()
         Dim sFolder As String = NewFolder()
         File.WriteAllText(Path.Combine(sFolder, "0.txt"), "barometer = 1013" & vbCrLf & "Indoor temp =21.5" & vbCrLf & "Indoor hum =40" & vbCrLf)
         File.WriteAllText(Path.Combine(sFolder, "2.txt"), "outdoor temp =-3.5" & vbCrLf & "outdoor hum =65" & vbCrLf & "rain =2.4" & vbCrLf &
@@ -26,6 +26,13 @@ Public Class WeatherDataUpdaterTests
                          File.AppendAllText(Path.Combine(sFolder, "2.txt"), "outdoor temp =-4.5" & vbCrLf)
                          Assert.Equal(0, oUpdater.Update())
                          Assert.Equal({-3.5, -4.5}, oManager.GetValeurHeureArray(4, 60).Select(Function(o) o.Valeur))
+
+                         ' One window is cleared and written again, shorter than before, while the other grows.
+                         File.WriteAllText(Path.Combine(sFolder, "0.txt"), "Indoor temp =22" & vbCrLf)
+                         File.AppendAllText(Path.Combine(sFolder, "2.txt"), "outdoor hum =70" & vbCrLf)
+                         Assert.Equal(0, oUpdater.Update())
+                         Assert.Equal({21.5, 22}, oManager.GetValeurHeureArray(3, 60).Select(Function(o) o.Valeur))
+                         Assert.Equal({65.0, 70}, oManager.GetValeurHeureArray(6, 60).Select(Function(o) o.Valeur))
                      End Sub)
         Finally
             Environment.SetEnvironmentVariable("STATION_WINDOW", Nothing)
