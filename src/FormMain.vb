@@ -389,14 +389,14 @@ Public Class FormMain
         Dim Success As Boolean
         Dim nIndex As Integer
 
-        OutputReportBuffer(0) = CByte(0)
+        OutputReportBuffer(0) = 0
 
         nIndex = 1
 
         ' Each space-separated item is parsed as a hex byte. A value that is not valid hex throws
         ' here.
-        For Each sValue As String In sMSG.Split(CType(" ", Char))
-            OutputReportBuffer(nIndex) = CByte(Byte.Parse(sValue, NumberStyles.HexNumber))
+        For Each sValue As String In sMSG.Split(" "c)
+            OutputReportBuffer(nIndex) = Byte.Parse(sValue, NumberStyles.HexNumber)
             nIndex += 1
         Next
 
@@ -574,7 +574,7 @@ Public Class FormMain
             For i = 2 To 1 + InputReportBuffer(1)
                 GlobalInputReportBuffer(GlobalInputReportBufferLength + i - 2) = InputReportBuffer(i)
             Next
-            GlobalInputReportBufferLength = GlobalInputReportBufferLength + (1 + InputReportBuffer(1) - 1)
+            GlobalInputReportBufferLength = GlobalInputReportBufferLength + InputReportBuffer(1)
 
             Console.WriteLine(Format(Now, "HH:mm:ss") & " : " & "(G) " & GetHex(GlobalInputReportBuffer, GlobalInputReportBufferLength - 1))
 
@@ -627,7 +627,6 @@ Public Class FormMain
                             For k = i To i + Lengthes(j) - 2
                                 Checksum = Checksum + GlobalInputReportBuffer(k)
                             Next
-                            Checksum = Checksum
                             ' The checksum is the sum of every frame byte before the last two,
                             ' stored little-endian in those two. For a barometer frame (length 7,
                             ' so 8 bytes) bytes 0 to 5 are summed and compared with byte 6 + 256 *
