@@ -21,7 +21,7 @@ Public Class WeatherDataUpdater
     Private sOldWDText1 As String = ""
     Private sOldWDText2 As String = ""
 
-    Private dNewData As Boolean = False
+    Private bNewData As Boolean = False
 
     Sub New(ByRef oWeatherDataManager As WeatherDataManager)
         Me.WeatherDataManager = oWeatherDataManager
@@ -31,9 +31,9 @@ Public Class WeatherDataUpdater
     ''' Returns 0 when at least one reading was parsed from newly appended window text, otherwise 1.
     ''' </summary>
     Public Function Update() As Integer
-        dNewData = False
+        bNewData = False
         GetWDData()
-        If dNewData Then Return 0
+        If bNewData Then Return 0
         Return 1
     End Function
 
@@ -132,18 +132,18 @@ Public Class WeatherDataUpdater
 
         ' Or, not OrElse, so every label is still parsed and added after an earlier one matched.
         ' The number is the manager slot for that reading.
-        dNewData = dNewData Or AnalyseWDData(sText, "barometer = ", 7) = 0
-        dNewData = dNewData Or AnalyseWDData(sText, "Indoor temp =", 3) = 0
-        dNewData = dNewData Or AnalyseWDData(sText, "Indoor hum =", 5) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "barometer = ", 7) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "Indoor temp =", 3) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "Indoor hum =", 5) = 0
 
-        dNewData = dNewData Or AnalyseWDData(sText, "outdoor temp =", 4) = 0
-        dNewData = dNewData Or AnalyseWDData(sText, "outdoor hum =", 6) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "outdoor temp =", 4) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "outdoor hum =", 6) = 0
 
-        dNewData = dNewData Or AnalyseWDData(sText, "rain =", 8) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "rain =", 8) = 0
 
-        dNewData = dNewData Or AnalyseWDData(sText, "speed= ", 1) = 0
-        dNewData = dNewData Or AnalyseWDData(sText, "dir ", 2) = 0
-        dNewData = dNewData Or AnalyseWDData(sText, "average ", 0) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "speed= ", 1) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "dir ", 2) = 0
+        bNewData = bNewData Or AnalyseWDData(sText, "average ", 0) = 0
 
     End Function
 
