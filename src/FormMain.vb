@@ -100,7 +100,7 @@ Public Class FormMain
         Try
             Dim DevicePathName(127) As String
             Dim Result As Boolean
-            Dim MyFileIOApiDeclarations As FileIOApiDeclarations.SECURITY_ATTRIBUTES
+            Dim MySecurityAttributes As FileIOApiDeclarations.SECURITY_ATTRIBUTES
             Dim MyGuid As System.Guid
             Dim HidGuidString As String
             Dim MySuccess As Boolean
@@ -124,10 +124,10 @@ Public Class FormMain
 
             ' ----------------
 
-            MyFileIOApiDeclarations.lpSecurityDescriptor = Nothing      '' ' Default to NULL.
-            MyFileIOApiDeclarations.bInheritHandle = True         '' ' Allow to the handle to be inherited by a child process.
+            MySecurityAttributes.lpSecurityDescriptor = Nothing      '' ' Default to NULL.
+            MySecurityAttributes.bInheritHandle = True         '' ' Allow to the handle to be inherited by a child process.
             ' nLength must hold the structure's size before the API reads it.
-            MyFileIOApiDeclarations.nLength = Len(MyFileIOApiDeclarations)
+            MySecurityAttributes.nLength = Len(MySecurityAttributes)
 
 
             GetVendorAndProductIDs(MyVendorID, MyProductID)
@@ -171,7 +171,7 @@ Public Class FormMain
                     '   even system keyboard and mouse, without read/write access,
                     '   and thus without interfering with Windows.
 
-                    HIDHandle = FileIOApiDeclarations.CreateFile(DevicePathName(MemberIndex), 0, FileIOApiDeclarations.FILE_SHARE_READ Or FileIOApiDeclarations.FILE_SHARE_WRITE, MyFileIOApiDeclarations, FileIOApiDeclarations.OPEN_EXISTING, 0, 0)
+                    HIDHandle = FileIOApiDeclarations.CreateFile(DevicePathName(MemberIndex), 0, FileIOApiDeclarations.FILE_SHARE_READ Or FileIOApiDeclarations.FILE_SHARE_WRITE, MySecurityAttributes, FileIOApiDeclarations.OPEN_EXISTING, 0, 0)
 
                     ' If the handle is valid:
 
@@ -258,7 +258,7 @@ Public Class FormMain
 
                     ReadHandle = FileIOApiDeclarations.CreateFile(MyDevicePathName, FileIOApiDeclarations.GENERIC_READ, _
                                                                   FileIOApiDeclarations.FILE_SHARE_READ Or FileIOApiDeclarations.FILE_SHARE_WRITE, _
-                                                                   MyFileIOApiDeclarations, FileIOApiDeclarations.OPEN_EXISTING, _
+                                                                   MySecurityAttributes, FileIOApiDeclarations.OPEN_EXISTING, _
                                                                    FileIOApiDeclarations.GENERIC_WRITE, 0)
 
                     ' If the read handle can't be opened for shared access, the device needs exclusive access.
@@ -272,7 +272,7 @@ Public Class FormMain
 
                         WriteHandle = FileIOApiDeclarations.CreateFile(MyDevicePathName, FileIOApiDeclarations.GENERIC_WRITE, _
                               FileIOApiDeclarations.FILE_SHARE_READ Or FileIOApiDeclarations.FILE_SHARE_WRITE, _
-                               MyFileIOApiDeclarations, FileIOApiDeclarations.OPEN_EXISTING, FileIOApiDeclarations.GENERIC_WRITE, 0)
+                               MySecurityAttributes, FileIOApiDeclarations.OPEN_EXISTING, FileIOApiDeclarations.GENERIC_WRITE, 0)
 
                     End If
                 End If
@@ -771,9 +771,7 @@ Public Class FormMain
             ' sensor number (&H42 from sensor 1 gives "421"), so each sensor has its own interval.
             Dim dtType As String = Hex(Bytes(1))
             If Bytes(1) = FRAMEKEY_TEMPERATURE Then
-                Dim iTemp As Integer
-                iTemp = Bytes(2) Mod 16
-                dtType = dtType & CStr(iTemp)
+                dtType = dtType & CStr(Bytes(2) Mod 16)
             End If
             Try
                 ' Item throws when the key is absent. LastReception then stays at OADate 0 and no
