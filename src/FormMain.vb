@@ -12,10 +12,8 @@ Public Class FormMain
 
     '=====================================================================================================
     'Key for the wanted frames
+    ' A frame's type is identified by its byte at offset 1.
     Const FRAMEKEY_DATETIME As Integer = &H60
-    ''' <summary>
-    ''' A frame's type is identified by its byte at offset 1.
-    ''' </summary>
     Const FRAMEKEY_RAIN As Integer = &H41
     Const FRAMEKEY_TEMPERATURE As Integer = &H42
     Const FRAMEKEY_WIND As Integer = &H48
@@ -24,11 +22,9 @@ Public Class FormMain
 
     '=====================================================================================================
     'Length of the wanted frames
+    ' Each value is the index of the frame's last byte. The frame spans that many bytes plus one,
+    ' with the checksum in the last two.
     Const FRAMELENGTH_DATETIME As Integer = 11
-    ''' <summary>
-    ''' Each value is the index of the frame's last byte. The frame spans that many bytes plus one,
-    ''' with the checksum in the last two.
-    ''' </summary>
     Const FRAMELENGTH_RAIN As Integer = 16
     Const FRAMELENGTH_TEMPERATURE As Integer = 11
     Const FRAMELENGTH_WIND As Integer = 10
@@ -37,10 +33,8 @@ Public Class FormMain
 
     '=====================================================================================================
     'Some messages used to initialize and synchronize the HID receiving tool
+    ' Start sends CI1, then OnDataRead sends CT1, CI2 and CI3, one per received report.
     Const MSG_CI1 As String = "20 00 08 01 00 C7 F5 C8"
-    ''' <summary>
-    ''' Sent one per received report, in the order set by OnDataRead.
-    ''' </summary>
     Const MSG_CI2 As String = "07 A1 01 00 20 A1 01 00"
     Const MSG_CI3 As String = "01 20 01 00 20 A1 01 00"
     Const MSG_CT1 As String = "21 09 00 02 00 00 08 00"
