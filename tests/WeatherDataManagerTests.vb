@@ -68,7 +68,7 @@ Public Class WeatherDataManagerTests
         Assert.Equal(0, oManager.GetSensorUpdateInterval(7))
         Assert.Equal(1, oManager.GetSensorQuality(7))
 
-        Thread.Sleep(400)
+        Thread.Sleep(300)
         oManager.Add(7, 1013)
         Thread.Sleep(200)
         oManager.Add(7, 1013)
@@ -76,7 +76,7 @@ Public Class WeatherDataManagerTests
         Assert.InRange(oManager.GetSensorUpdateInterval(7), 0.15, 0.35)
         Assert.Equal(1, oManager.GetSensorQuality(7))
 
-        ' Overdue readings lower the quality: about 3 received of 1.6 s / 0.2 s expected
+        ' Overdue readings lower the quality: about 3 received of 1.5 s / 0.2 s expected
         Thread.Sleep(1000)
         Assert.InRange(oManager.GetSensorQuality(7), 0.2, 0.6)
     End Sub
